@@ -381,6 +381,8 @@ Error_Geräte_Suchen:
 
         Do
             Application.DoEvents()
+            ' Mono never raises DataReceived, so arrived bytes are handed to its handler here.
+            If SerialPort1.BytesToRead > 0 Then SerialPort1_DataReceived(SerialPort1, Nothing)
             If SerialReceiveBuffer <> "" Then
                 If Strings.Right(SerialReceiveBuffer, 1) = vbLf Then
                     TimerDelay.Enabled = False
