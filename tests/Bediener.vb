@@ -49,6 +49,11 @@ Friend Class Bediener
         Next
     End Sub
 
+    ''' <summary>A key pressed while the form has the focus; KeyPreview hands it to the form first.</summary>
+    Public Shared Sub Taste(Fenster As Form, Tasten As Keys)
+        GetType(Control).GetMethod("OnKeyDown", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(Fenster, {New KeyEventArgs(Tasten)})
+    End Sub
+
     Public Sub Dispose() Implements IDisposable.Dispose
         Uhr.Dispose()
     End Sub
