@@ -203,8 +203,8 @@ Public Class FormMain
                             Next
 
                             ' The checksum is the two's complement of the sum's low byte. A low
-                            ' byte of 0x3C gives 256 - 60 = 196 = 0xC4.
-                            Prüfsumme = CShort(255 - (Prüfsumme And 255) + 1)
+                            ' byte of 0x3C gives 256 - 60 = 196 = 0xC4, a low byte of 0 gives 0.
+                            Prüfsumme = CShort((255 - (Prüfsumme And 255) + 1) And 255)
                             Textreihe = Hex(Prüfsumme)
                             If Len(Textreihe) = 1 Then Textreihe = "0" & Textreihe
                             Was = Was & Textreihe

@@ -22,31 +22,32 @@ Friend Class Bediener
     End Sub
 
     Private Sub Uhr_Tick(sender As Object, e As EventArgs) Handles Uhr.Tick
-        Dim Text As FieldInfo
-        For Each Fenster As Form In Application.OpenForms
-            If Not Fenster.Modal Or Not Fenster.Visible Then Continue For
-            Text = Fenster.GetType().GetField("msgbox_text", BindingFlags.NonPublic Or BindingFlags.Instance)
-            If Text IsNot Nothing Then
-                Meldungen.Add(CStr(Text.GetValue(Fenster)))
-                Fenster.Close()
-            ElseIf TypeOf Fenster Is FormBlackbox Then
-                For Each Tabelle As DataGridView In {CType(Fenster, FormBlackbox).DataGridViewZähler, CType(Fenster, FormBlackbox).DataGridViewProtokoll}
-                    For Each Zeile As DataGridViewRow In Tabelle.Rows
-                        Blackbox.Add(String.Join(" ", Zeile.Cells.Cast(Of DataGridViewCell).Select(Function(Zelle) CStr(Zelle.Value))))
-                    Next
-                Next
-                CType(Fenster, FormBlackbox).ButtonSchließen.PerformClick()
-            Else
-                ' InputBox: a TextBox; file dialogs: the editable file name ComboBox.
-                For Each Feld As Control In Fenster.Controls
-                    If TypeOf Feld Is TextBox OrElse (Feld.GetType() Is GetType(ComboBox) AndAlso CType(Feld, ComboBox).DropDownStyle = ComboBoxStyle.DropDown) Then Feld.Text = Eingaben.Dequeue()
-                Next
-                For Each Knopf As Control In Fenster.Controls
-                    If TypeOf Knopf Is Button AndAlso {"OK", "Open", "Save"}.Contains(Knopf.Text) Then CType(Knopf, Button).PerformClick()
-                Next
-            End If
-            Exit For
+        Dim Fenster As Form = Nothing, Text As FieldInfo
+        ' The dialog in front is the last modal one opened.
+        For Each Offen As Form In Application.OpenForms
+            If Offen.Modal And Offen.Visible Then Fenster = Offen
         Next
+        If Fenster Is Nothing Then Exit Sub
+        Text = Fenster.GetType().GetField("msgbox_text", BindingFlags.NonPublic Or BindingFlags.Instance)
+        If Text IsNot Nothing Then
+            Meldungen.Add(CStr(Text.GetValue(Fenster)))
+            Fenster.Close()
+        ElseIf TypeOf Fenster Is FormBlackbox Then
+            For Each Tabelle As DataGridView In {CType(Fenster, FormBlackbox).DataGridViewZähler, CType(Fenster, FormBlackbox).DataGridViewProtokoll}
+                For Each Zeile As DataGridViewRow In Tabelle.Rows
+                    Blackbox.Add(String.Join(" ", Zeile.Cells.Cast(Of DataGridViewCell).Select(Function(Zelle) CStr(Zelle.Value))))
+                Next
+            Next
+            CType(Fenster, FormBlackbox).ButtonSchließen.PerformClick()
+        ElseIf Eingaben.Count > 0 Then
+            ' InputBox: a TextBox; file dialogs: the editable file name ComboBox.
+            For Each Feld As Control In Fenster.Controls
+                If TypeOf Feld Is TextBox OrElse (Feld.GetType() Is GetType(ComboBox) AndAlso CType(Feld, ComboBox).DropDownStyle = ComboBoxStyle.DropDown) Then Feld.Text = Eingaben.Dequeue()
+            Next
+            For Each Knopf As Control In Fenster.Controls
+                If TypeOf Knopf Is Button AndAlso {"OK", "Open", "Save"}.Contains(Knopf.Text) Then CType(Knopf, Button).PerformClick()
+            Next
+        End If
     End Sub
 
     ''' <summary>A key pressed while the form has the focus; KeyPreview hands it to the form first.</summary>

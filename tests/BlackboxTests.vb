@@ -4,7 +4,7 @@
 ''' </summary>
 Public Class BlackboxTests
 
-    Private Shared Function Mit_Service(Eingabe As String, Optional Suchen As Boolean = True) As FormMain
+    Friend Shared Function Mit_Service(Eingabe As String, Optional Suchen As Boolean = True) As FormMain
         Dim Fenster As New FormMain
         Fenster.Show()
         Using Nutzer As New Bediener(Eingabe)
