@@ -69,13 +69,13 @@ Partial Class FormBlackbox
         '
         Me.ColumnFehler.HeaderText = "Fehler"
         Me.ColumnFehler.Name = "ColumnFehler"
-        Me.ColumnFehler.Width = 160
+        Me.ColumnFehler.Width = 175
         '
         'ColumnAnzahl
         '
         Me.ColumnAnzahl.HeaderText = "Anzahl"
         Me.ColumnAnzahl.Name = "ColumnAnzahl"
-        Me.ColumnAnzahl.Width = 60
+        Me.ColumnAnzahl.Width = 50
         '
         'GroupBoxProtokoll
         '
@@ -109,31 +109,31 @@ Partial Class FormBlackbox
         '
         'ColumnU1sVor
         '
-        Me.ColumnU1sVor.HeaderText = "Spannung 1s vor KSM"
+        Me.ColumnU1sVor.HeaderText = "1s vor KSM"
         Me.ColumnU1sVor.Name = "ColumnU1sVor"
         Me.ColumnU1sVor.Width = 80
         '
         'ColumnStrom
         '
-        Me.ColumnStrom.HeaderText = "Kurzschluss-strom"
+        Me.ColumnStrom.HeaderText = "Strom"
         Me.ColumnStrom.Name = "ColumnStrom"
         Me.ColumnStrom.Width = 80
         '
         'ColumnU1sNach
         '
-        Me.ColumnU1sNach.HeaderText = "Spannung 1s nach KSM"
+        Me.ColumnU1sNach.HeaderText = "1s nach KSM"
         Me.ColumnU1sNach.Name = "ColumnU1sNach"
         Me.ColumnU1sNach.Width = 80
         '
         'ColumnU2sNach
         '
-        Me.ColumnU2sNach.HeaderText = "Spannung 2s nach KSM"
+        Me.ColumnU2sNach.HeaderText = "2s nach KSM"
         Me.ColumnU2sNach.Name = "ColumnU2sNach"
         Me.ColumnU2sNach.Width = 80
         '
         'ColumnU3sNach
         '
-        Me.ColumnU3sNach.HeaderText = "Spannung 3s nach KSM"
+        Me.ColumnU3sNach.HeaderText = "3s nach KSM"
         Me.ColumnU3sNach.Name = "ColumnU3sNach"
         Me.ColumnU3sNach.Width = 80
         '
