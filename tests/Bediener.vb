@@ -18,6 +18,8 @@ Friend Class Bediener
     Sub New(ParamArray Eingaben() As String)
         Me.Eingaben = New Queue(Of String)(Eingaben)
         Threading.Thread.CurrentThread.CurrentCulture = New Globalization.CultureInfo("de-DE")
+        ' Mono's file dialogs fall back to the desktop folder, which a new machine may lack.
+        IO.Directory.CreateDirectory(Environment.GetFolderPath(Environment.SpecialFolder.DesktopDirectory))
         Uhr.Start()
     End Sub
 
@@ -45,7 +47,8 @@ Friend Class Bediener
                 If TypeOf Feld Is TextBox OrElse (Feld.GetType() Is GetType(ComboBox) AndAlso CType(Feld, ComboBox).DropDownStyle = ComboBoxStyle.DropDown) Then Feld.Text = Eingaben.Dequeue()
             Next
             For Each Knopf As Control In Fenster.Controls
-                If TypeOf Knopf Is Button AndAlso {"OK", "Open", "Save"}.Contains(Knopf.Text) Then CType(Knopf, Button).PerformClick()
+                ' Pressed after this tick, so that a dialog the press opens gets answered too.
+                If TypeOf Knopf Is Button AndAlso {"OK", "Open", "Save"}.Contains(Knopf.Text) Then Fenster.BeginInvoke(New MethodInvoker(AddressOf CType(Knopf, Button).PerformClick))
             Next
         End If
     End Sub
