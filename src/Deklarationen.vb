@@ -1,10 +1,11 @@
 ''' <summary>
-''' Globale Deklarationen: Programmvariante, Titel und Gerätename der Meldungen, die Gerätedaten,
-''' die Datensätze der Messdaten und die zuletzt gelesene Blackbox.
+''' Global declarations: the program variant, the message box title and device name that
+''' Form1_Load sets from it, the device and measurement record structures, and the last blackbox
+''' read by ButtonBBLesen_Click.
 ''' </summary>
 Module Deklarationen
     ''' <summary>
-    ''' Programmvariante; "Caldatia" ist NorveVex mit dem Veldaza-Gerät.
+    ''' The program variant: "Caldatia" is NorveVex with the Veldaza device.
     ''' </summary>
     Public Const Versionsname As String = "Caldatia"
     Public MSGBOXTitle As String
@@ -21,7 +22,7 @@ Module Deklarationen
     End Structure
 
     ''' <summary>
-    ''' Ein String mit seinen Messwerten, als Text für die Tabelle.
+    ''' One string with its measured values, as the text shown in the grid.
     ''' </summary>
     Structure sMS_Datensatz
         Dim Objektname As String
@@ -40,7 +41,7 @@ Module Deklarationen
     End Structure
 
     ''' <summary>
-    ''' Objekt-Datensatz im Gerät: eigene Nummer, Verkettung der Objekte und ihrer Strings.
+    ''' An object record: its own record number and the links to the other objects and its strings.
     ''' </summary>
     Structure sMS_Objsatz
         Dim Obj_Name As String
@@ -53,7 +54,7 @@ Module Deklarationen
     End Structure
 
     ''' <summary>
-    ''' String-Datensatz im Gerät: eigene Nummer und Verkettung der Strings.
+    ''' A string record: its own record number and the links to the previous and next string.
     ''' </summary>
     Structure sMS_Strsatz
         Dim Str_Name As String
@@ -63,7 +64,7 @@ Module Deklarationen
     End Structure
 
     ''' <summary>
-    ''' Ein Eintrag des Dauerkurzschluss-Protokolls: Spannungen in V, Strom in A.
+    ''' One entry of the short-circuit log: voltages in V, current in A.
     ''' </summary>
     Structure DauerKS_Protokoll_Struct
         Dim Spannung_1s_vor_KSM As Short
@@ -74,7 +75,7 @@ Module Deklarationen
     End Structure
 
     ''' <summary>
-    ''' Blackbox des Geräts: zehn Fehlerzähler und das Dauerkurzschluss-Protokoll.
+    ''' The device's blackbox: ten fault counters and the short-circuit log.
     ''' </summary>
     Structure Blackbox_Struct
         Dim Overvoltage As Short
