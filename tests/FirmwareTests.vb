@@ -42,7 +42,7 @@ Public Class FirmwareTests
     <Fact>
     Sub Update_startet_den_Loader_und_schreibt_die_Seiten_der_dat()
         Dim Zeilen = {":101000000F1F2F3F4F5F6F7F7767574737271707B0", ":101010000D1629374553616F685A4C3E302214062D", ":101030000E1C2A3846546268695B4D3F3123150700",
-                      ":10FFF0001F2D3B49576573A38B6C5E504234261806", ":1004000152606E7C8A98A6B4AD9F91837567594BF3", ":00000001FF"}
+                      ":10FFF0001F2D3B49576573A38B6C5E504234261806", ":1004800152606E7C8A98A6B4AD9F91837567594BF3", ":00000001FF"}
         Dim Dat = Datei(".dat", Zeilen)
         Dim Daten = Function(Zeile As Integer) Mid(Zeilen(Zeile), 10, 32)
         Using Gerät As New Ersatzgerät
@@ -63,9 +63,9 @@ Public Class FirmwareTests
             Dim Leer = Function(Bytes As Integer) New String("F"c, Bytes * 2)
             Assert.Equal(Daten(0) & Daten(1) & Leer(16) & Daten(2) & Leer(64), Gerät.Wert("FW001000"))
             Assert.Equal(Leer(112) & Daten(3), Gerät.Wert("FW00FF80"))
-            Assert.Equal(Daten(4) & Leer(112), Gerät.Wert("FW010400"))
-            Assert.Equal({Leer(128), Leer(128), Leer(128), Leer(128), Nothing, Nothing},
-                         {Gerät.Wert("FW001080"), Gerät.Wert("FW001180"), Gerät.Wert("FW010580"), Gerät.Wert("FW00FE00"), Gerät.Wert("FW010600"), Gerät.Wert("FW001200")})
+            Assert.Equal(Daten(4) & Leer(112), Gerät.Wert("FW010480"))
+            Assert.Equal({Leer(128), Leer(128), Leer(128), Leer(128), Leer(128), Nothing, Nothing},
+                         {Gerät.Wert("FW001080"), Gerät.Wert("FW001180"), Gerät.Wert("FW010400"), Gerät.Wert("FW010580"), Gerät.Wert("FW00FE00"), Gerät.Wert("FW010600"), Gerät.Wert("FW001200")})
             Assert.Equal("0", Gerät.Wert("LADER"))
         End Using
     End Sub
