@@ -43,7 +43,7 @@ Public Class FormMain
         If Datei = "" Then
             Exit Sub
         End If
-        If Strings.Right(Datei, 3) <> "hex" Then
+        If LCase(Strings.Right(Datei, 3)) <> "hex" Then
             MsgBox("Dateityp falsch, es dürfen nur die hex-Dateien gewählt werden!", MsgBoxStyle.Critical, MSGBOXTitle)
             Exit Sub
         End If
@@ -510,14 +510,16 @@ Error_Geräte_Suchen:
             SerialPort1.Write("FW:UPDATE:START" & vbLf)
             DelayCOM(50)
             Buffer_String = SerialReceiveBuffer
-            ' Only FW:UPDATE:STARTED marks the device as disconnected. Any other reply ends the
-            ' method without a message.
+            ' Only FW:UPDATE:STARTED marks the device as disconnected. Any other reply closes the
+            ' port and ends the method without a message.
             If InStr(Buffer_String, "FW:UPDATE:STARTED") <> 0 Then
                 On Error Resume Next
                 Close_COM_Savety()
                 On Error GoTo Error_FW_Update
                 GerätIstNichtVerbunden()
                 MsgBox("FW-Update wurde aktiviert. Schalten Sie das Gerät erneut ein." & vbLf & "Warten Sie, bis Gerät am USB-Anschluß erkannt wurde und verbinden Sie wieder das Gerät.", MsgBoxStyle.Information, MSGBOXTitle)
+            Else
+                Close_COM_Savety()
             End If
             Exit Sub
         End If
@@ -534,7 +536,7 @@ Error_Geräte_Suchen:
         If Datei = "" Then
             Exit Sub
         End If
-        If Strings.Right(Datei, 3) <> "dat" Then
+        If LCase(Strings.Right(Datei, 3)) <> "dat" Then
             MsgBox("Dateityp falsch, es dürfen nur die dat-Dateien gewählt werden!", MsgBoxStyle.Critical, MSGBOXTitle)
             Exit Sub
         End If
@@ -1775,7 +1777,7 @@ ERROR_DIALOG_KONSTRUKTOR:
         If Datei = "" Then
             Exit Sub
         End If
-        If Strings.Right(Datei, 3) <> "csv" Then
+        If LCase(Strings.Right(Datei, 3)) <> "csv" Then
             MsgBox("Dateityp falsch, es dürfen nur die csv-Dateien ausgewählt werden!", MsgBoxStyle.Critical, MSGBOXTitle)
             Exit Sub
         End If
@@ -1825,10 +1827,12 @@ ERROR_MW_EXPORT:
 
     ''' <summary>
     ''' Takes the object of the last data row. The new string is numbered by how many rows anywhere
-    ''' in the grid carry that object name, plus one.
+    ''' in the grid carry that object name, plus one. With no data rows there is no object, and
+    ''' nothing is added.
     ''' </summary>
     Private Sub ButtonStringPlus_Click(sender As System.Object, e As System.EventArgs) Handles ButtonStringPlus.Click
         Dim CLI As Short, String_Name As String
+        If DataGridView1.Rows.Count() = 1 Then Exit Sub
         String_Name = DataGridView1.Item(0, DataGridView1.Rows.Count() - 2).Value
         CLI = 1
         For CLI_2 As Integer = 1 To (DataGridView1.Rows.Count() - 1)

@@ -24,6 +24,8 @@ Public Class MessdatenTests
     Sub Neu_Objekt_und_String_benennen_die_Zeilen()
         Dim Fenster As New FormMain
         Fenster.Show()
+        Fenster.ButtonStringPlus.PerformClick()
+        Assert.Empty(Zeilen(Fenster.DataGridView1))
         Fenster.ButtonNeu.PerformClick()
         Assert.Equal({"Objekt1;String1;;;;;;;;;;;"}, Zeilen(Fenster.DataGridView1))
 
