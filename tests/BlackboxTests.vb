@@ -4,6 +4,9 @@
 ''' </summary>
 Public Class BlackboxTests
 
+    ''' <summary>A device whose loader runs.</summary>
+    Friend Shared ReadOnly Lader As String() = {"TYPE=Veldaza Memory", "SERIALNO=1", "FIRMWARE=V1", "LOADER=Loader V1.03", "HARDWARE=A", "LADER=1"}
+
     Friend Shared Function Mit_Service(Eingabe As String, Optional Suchen As Boolean = True) As FormMain
         Dim Fenster As New FormMain
         Fenster.Show()
@@ -78,7 +81,6 @@ Public Class BlackboxTests
 
     <Fact>
     Sub Loader_und_Antwort_ohne_BB_werden_abgewiesen()
-        Dim Lader = {"TYPE=Veldaza Memory", "SERIALNO=1", "FIRMWARE=V1", "LOADER=Loader V1.03", "HARDWARE=A", "LADER=1"}
         Dim Fenster As FormMain
         Using Gerät As New Ersatzgerät(Lader)
             Fenster = Mit_Service("FW ein!")

@@ -72,7 +72,6 @@ Public Class FirmwareTests
 
     <Fact>
     Sub Falscher_Dateityp_ungültige_dat_und_stummes_Gerät_brechen_ab()
-        Dim Lader = {"TYPE=Veldaza Memory", "SERIALNO=1", "FIRMWARE=V1", "LOADER=Loader V1.03", "HARDWARE=A", "LADER=1"}
         Dim Fenster As FormMain
         Fenster = BlackboxTests.Mit_Service("Hex ein", False)
         Using Nutzer As New Bediener("FW ein!", Datei(".dat", ":00000001FF"))
@@ -81,7 +80,7 @@ Public Class FirmwareTests
             Assert.Equal({"Dateityp falsch, es dürfen nur die hex-Dateien gewählt werden!"}, Nutzer.Meldungen)
         End Using
 
-        Using Gerät As New Ersatzgerät(Lader)
+        Using Gerät As New Ersatzgerät(BlackboxTests.Lader)
             Fenster = BlackboxTests.Mit_Service("FW ein!")
             Using Nutzer As New Bediener(Datei(".hex", ":00000001FF"), Datei(".dat", ":101000000F1F2F3F4F5F6F7F7767574737271707B0", ":00000001FF", "x"))
                 Fenster.ButtonFWUpdate.PerformClick()
