@@ -1,6 +1,6 @@
 ''' <summary>
 ''' Global declarations: the program variant, the message box title and device name that
-''' Form1_Load sets from it, the device and measurement record structures, and the last blackbox
+''' FormMain_Load sets from it, the device and measurement record structures, and the last blackbox
 ''' read by ButtonBBLesen_Click.
 ''' </summary>
 Module Deklarationen

@@ -41,7 +41,7 @@ Partial Class FormMain
         Me.ButtonFWUpdate = New System.Windows.Forms.Button()
         Me.LabelFWVersion = New System.Windows.Forms.Label()
         Me.Label3 = New System.Windows.Forms.Label()
-        Me.Button3 = New System.Windows.Forms.Button()
+        Me.ButtonSchließen = New System.Windows.Forms.Button()
         Me.GroupBoxBB = New System.Windows.Forms.GroupBox()
         Me.ButtonBBNullen = New System.Windows.Forms.Button()
         Me.ButtonBBLesen = New System.Windows.Forms.Button()
@@ -67,8 +67,8 @@ Partial Class FormMain
         Me.Column11 = New System.Windows.Forms.DataGridViewTextBoxColumn()
         Me.Column12 = New System.Windows.Forms.DataGridViewTextBoxColumn()
         Me.Column13 = New System.Windows.Forms.DataGridViewTextBoxColumn()
-        Me.Button4 = New System.Windows.Forms.Button()
-        Me.Button2 = New System.Windows.Forms.Button()
+        Me.ButtonSchreiben = New System.Windows.Forms.Button()
+        Me.ButtonLesen = New System.Windows.Forms.Button()
         Me.ToolTip1 = New System.Windows.Forms.ToolTip(Me.components)
         Me.SaveFileDialog1 = New System.Windows.Forms.SaveFileDialog()
         Me.GroupBox1.SuspendLayout()
@@ -235,14 +235,14 @@ Partial Class FormMain
         Me.Label3.TabIndex = 10
         Me.Label3.Text = "FW-Version:"
         '
-        'Button3
+        'ButtonSchließen
         '
-        Me.Button3.Location = New System.Drawing.Point(773, 651)
-        Me.Button3.Name = "Button3"
-        Me.Button3.Size = New System.Drawing.Size(75, 23)
-        Me.Button3.TabIndex = 9
-        Me.Button3.Text = "Schließen"
-        Me.Button3.UseVisualStyleBackColor = True
+        Me.ButtonSchließen.Location = New System.Drawing.Point(773, 651)
+        Me.ButtonSchließen.Name = "ButtonSchließen"
+        Me.ButtonSchließen.Size = New System.Drawing.Size(75, 23)
+        Me.ButtonSchließen.TabIndex = 9
+        Me.ButtonSchließen.Text = "Schließen"
+        Me.ButtonSchließen.UseVisualStyleBackColor = True
         '
         'GroupBoxBB
         '
@@ -284,8 +284,8 @@ Partial Class FormMain
         Me.GroupBox2.Controls.Add(Me.ButtonExport)
         Me.GroupBox2.Controls.Add(Me.ButtonNeu)
         Me.GroupBox2.Controls.Add(Me.DataGridView1)
-        Me.GroupBox2.Controls.Add(Me.Button4)
-        Me.GroupBox2.Controls.Add(Me.Button2)
+        Me.GroupBox2.Controls.Add(Me.ButtonSchreiben)
+        Me.GroupBox2.Controls.Add(Me.ButtonLesen)
         Me.GroupBox2.Location = New System.Drawing.Point(12, 155)
         Me.GroupBox2.Name = "GroupBox2"
         Me.GroupBox2.Size = New System.Drawing.Size(836, 490)
@@ -489,25 +489,25 @@ Partial Class FormMain
         Me.Column13.ToolTipText = "Betriebsstrom"
         Me.Column13.Width = 50
         '
-        'Button4
+        'ButtonSchreiben
         '
-        Me.Button4.Location = New System.Drawing.Point(620, 19)
-        Me.Button4.Name = "Button4"
-        Me.Button4.Size = New System.Drawing.Size(98, 23)
-        Me.Button4.TabIndex = 4
-        Me.Button4.Text = "schreiben"
-        Me.ToolTip1.SetToolTip(Me.Button4, "Messdaten ins Gerät schreiben")
-        Me.Button4.UseVisualStyleBackColor = True
+        Me.ButtonSchreiben.Location = New System.Drawing.Point(620, 19)
+        Me.ButtonSchreiben.Name = "ButtonSchreiben"
+        Me.ButtonSchreiben.Size = New System.Drawing.Size(98, 23)
+        Me.ButtonSchreiben.TabIndex = 4
+        Me.ButtonSchreiben.Text = "schreiben"
+        Me.ToolTip1.SetToolTip(Me.ButtonSchreiben, "Messdaten ins Gerät schreiben")
+        Me.ButtonSchreiben.UseVisualStyleBackColor = True
         '
-        'Button2
+        'ButtonLesen
         '
-        Me.Button2.Location = New System.Drawing.Point(515, 19)
-        Me.Button2.Name = "Button2"
-        Me.Button2.Size = New System.Drawing.Size(99, 23)
-        Me.Button2.TabIndex = 3
-        Me.Button2.Text = "lesen"
-        Me.ToolTip1.SetToolTip(Me.Button2, "Messdaten vom Gerät lesen")
-        Me.Button2.UseVisualStyleBackColor = True
+        Me.ButtonLesen.Location = New System.Drawing.Point(515, 19)
+        Me.ButtonLesen.Name = "ButtonLesen"
+        Me.ButtonLesen.Size = New System.Drawing.Size(99, 23)
+        Me.ButtonLesen.TabIndex = 3
+        Me.ButtonLesen.Text = "lesen"
+        Me.ToolTip1.SetToolTip(Me.ButtonLesen, "Messdaten vom Gerät lesen")
+        Me.ButtonLesen.UseVisualStyleBackColor = True
         '
         'ToolTip1
         '
@@ -520,7 +520,7 @@ Partial Class FormMain
         Me.ClientSize = New System.Drawing.Size(858, 679)
         Me.Controls.Add(Me.GroupBox2)
         Me.Controls.Add(Me.GroupBoxBB)
-        Me.Controls.Add(Me.Button3)
+        Me.Controls.Add(Me.ButtonSchließen)
         Me.Controls.Add(Me.GroupBoxFW)
         Me.Controls.Add(Me.GroupBox1)
         Me.FormBorderStyle = System.Windows.Forms.FormBorderStyle.Fixed3D
@@ -556,14 +556,14 @@ Partial Class FormMain
     Friend WithEvents LabelHWVersion As System.Windows.Forms.Label
     Friend WithEvents Label4 As System.Windows.Forms.Label
     Friend WithEvents ButtonFWUpdate As System.Windows.Forms.Button
-    Friend WithEvents Button3 As System.Windows.Forms.Button
+    Friend WithEvents ButtonSchließen As System.Windows.Forms.Button
     Friend WithEvents ProgressBar1 As System.Windows.Forms.ProgressBar
     Friend WithEvents GroupBoxBB As System.Windows.Forms.GroupBox
     Friend WithEvents ButtonBBNullen As System.Windows.Forms.Button
     Friend WithEvents ButtonBBLesen As System.Windows.Forms.Button
     Friend WithEvents GroupBox2 As System.Windows.Forms.GroupBox
-    Friend WithEvents Button4 As System.Windows.Forms.Button
-    Friend WithEvents Button2 As System.Windows.Forms.Button
+    Friend WithEvents ButtonSchreiben As System.Windows.Forms.Button
+    Friend WithEvents ButtonLesen As System.Windows.Forms.Button
     Friend WithEvents DataGridView1 As System.Windows.Forms.DataGridView
     Friend WithEvents ButtonExport As System.Windows.Forms.Button
     Friend WithEvents ButtonNeu As System.Windows.Forms.Button

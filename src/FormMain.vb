@@ -11,7 +11,7 @@ Public Class FormMain
     Dim PortStream_Backup As System.IO.Stream
     Dim SerialReceiveBuffer As String
     ''' <summary>
-    ''' Button2 and Button4 both ReDim MW, and entries are used from index 1.
+    ''' ButtonLesen and ButtonSchreiben both ReDim MW, and entries are used from index 1.
     ''' </summary>
     Dim MW() As sMS_Datensatz
 
@@ -20,7 +20,7 @@ Public Class FormMain
     ''' goes next to the source file with the extension replaced by "dat". Every present row in
     ''' blocks 8 to 161 is re-encoded on the way.
     ''' </summary>
-    Private Sub Button1_Click(sender As System.Object, e As System.EventArgs) Handles ButtonHexDatKonverter.Click
+    Private Sub ButtonHexDatKonverter_Click(sender As System.Object, e As System.EventArgs) Handles ButtonHexDatKonverter.Click
         Dim Shift As Boolean
         Dim Anzahl As Short, Prüfsumme As Short
         Dim Adr_Reihe() As Short
@@ -440,7 +440,7 @@ Error_Geräte_Suchen:
     ''' Versionsname chooses the window title, the message box title and the device name used in
     ''' messages.
     ''' </summary>
-    Private Sub Form1_Load(sender As System.Object, e As System.EventArgs) Handles MyBase.Load
+    Private Sub FormMain_Load(sender As System.Object, e As System.EventArgs) Handles MyBase.Load
         If Versionsname = "Caldatia" Then
             Text = "NorveVex"
             MSGBOXTitle = "NorveVex"
@@ -822,11 +822,11 @@ Error_FW_Update:
 
     End Sub
 
-    Private Sub Form1_FormClosing(ByVal sender As Object, ByVal e As System.Windows.Forms.FormClosingEventArgs) Handles Me.FormClosing
+    Private Sub FormMain_FormClosing(ByVal sender As Object, ByVal e As System.Windows.Forms.FormClosingEventArgs) Handles Me.FormClosing
         Programm_Beenden()
     End Sub
 
-    Private Sub Button3_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Button3.Click
+    Private Sub ButtonSchließen_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles ButtonSchließen.Click
         Programm_Beenden()
     End Sub
 
@@ -997,7 +997,7 @@ Error_BB_Lesen:
     ''' number. Objects are then followed through their next-object field, and each object's strings
     ''' through their next-string field. Every string becomes one MW entry and one grid row.
     ''' </summary>
-    Private Sub Button2_Click(sender As System.Object, e As System.EventArgs) Handles Button2.Click
+    Private Sub ButtonLesen_Click(sender As System.Object, e As System.EventArgs) Handles ButtonLesen.Click
         Dim Zähler_Start As Integer, Zähler_Ende As Integer, Anzahl_Strings As Integer
         Dim Buffer_String As String, Buffer_String_2 As String, Buffer_String_3 As Double, Buffer_String_4 As String, Buffer_String_5 As String
         Dim Prozent_Gesamt_Neu As Integer
@@ -1029,9 +1029,9 @@ Error_BB_Lesen:
 
         If InStr(Buffer_String, "MW:WAS:READ") <> 0 Then
             ' Positions 12-15 hold the object count and 16-19 the next free record number, as
-            ' written by Button4. Zähler_Ende is therefore the total of object and string records.
-            ' Example: 2 objects and 3 strings send "0002" and "0006", giving Zähler_Ende 5 and
-            ' MW(3); MW(0) stays unused.
+            ' written by ButtonSchreiben. Zähler_Ende is therefore the total of object and string
+            ' records. Example: 2 objects and 3 strings send "0002" and "0006", giving Zähler_Ende 5
+            ' and MW(3); MW(0) stays unused.
             Zähler_Start = CInt(Int("&H" & Mid(Buffer_String, 12, 4)))
             Zähler_Ende = CInt(Int("&H" & Mid(Buffer_String, 16, 4)) - 1)
             ReDim MW(Zähler_Ende - Zähler_Start)
@@ -1071,7 +1071,7 @@ try_again:
                 ' Objektname
                 Buffer_String_4 = ""
                 ' Only the first nine name bytes (18 hex digits) are read, and "00" bytes are
-                ' skipped. Button4 pads names with spaces, which Trim removes further down.
+                ' skipped. ButtonSchreiben pads names with spaces, which Trim removes further down.
                 For CLI_4 = 0 To 8
                     Buffer_String_2 = Mid(Buffer_String, 36 + (CLI_4 * 2), 2)
                     If Buffer_String_2 <> "00" Then
@@ -1134,8 +1134,8 @@ try_again_2:
                     ' Datum / Uhrzeit
                     Buffer_String_2 = ""
                     ' The date uses year 56-59, month 60-61 and day 62-63, then hour, minute and
-                    ' second as two digits each. A year of FFFF shows the placeholder; Button4
-                    ' writes FFFF there for every string.
+                    ' second as two digits each. A year of FFFF shows the placeholder;
+                    ' ButtonSchreiben writes FFFF there for every string.
                     If Mid(Buffer_String, 56, 4) = "FFFF" Then
                         Buffer_String_2 = "--.--.---- --:--:--"
                     Else
@@ -1242,7 +1242,7 @@ try_again_2:
 
                     Buffer_String_2 = Mid(Buffer_String, 98, 4)
                     ' The empty marker for temperature is FF9D, not FFFF. This matches the filler
-                    ' Button4 writes.
+                    ' ButtonSchreiben writes.
                     If Buffer_String_2 = "FF9D" Then
                         MW(CLI_2).T = "---"
                     Else
@@ -1330,7 +1330,7 @@ Error_MW_Lesen:
     ''' is: header record 0, one record per object, one per string, five records of zeros, then the
     ''' PC time, then MW:REINIT.
     ''' </summary>
-    Private Sub Button4_Click(sender As System.Object, e As System.EventArgs) Handles Button4.Click
+    Private Sub ButtonSchreiben_Click(sender As System.Object, e As System.EventArgs) Handles ButtonSchreiben.Click
         Dim Adr_max As Integer, String_max As Integer, Objekt_Liste() As sMS_Objsatz, String_adr As Integer
         Dim String_max2 As Integer
         Dim String_Liste() As sMS_Strsatz
@@ -1447,8 +1447,8 @@ Error_MW_Lesen:
 
 Schleife_3:
         SerialReceiveBuffer = ""
-        ' Header record 0 carries the object count and the next free record number. Button2 reads
-        ' these back as Zähler_Start and Zähler_Ende + 1.
+        ' Header record 0 carries the object count and the next free record number. ButtonLesen
+        ' reads these back as Zähler_Start and Zähler_Ende + 1.
         Buffer_String = "MW:WRITE0000"
         Buffer_String_2 = Hex(Adr_max)
         Do While Len(Buffer_String_2) < 4
@@ -1526,7 +1526,7 @@ Schleife_2:
             Buffer_String = Buffer_String & Buffer_String_2
 
             ' Names are sent as the hex code of each character, padded to 16 with spaces (0x20).
-            ' Longer names are sent in full, but Button2 keeps only the first nine characters.
+            ' Longer names are sent in full, but ButtonLesen keeps only the first nine characters.
             For CLI = 1 To Len(Objekt_Liste(Objekt_Zähler).Obj_Name)
                 Buffer_String_2 = Mid(Objekt_Liste(Objekt_Zähler).Obj_Name, CLI, 1)
                 Buffer_String_2 = Hex(Asc(Buffer_String_2))
@@ -1604,7 +1604,7 @@ Schleife:
             Next
 
             ' After the name, every measurement field is sent as F digits, with FF9D in the
-            ' temperature field. Button2 then shows each value as "---" and the date as the
+            ' temperature field. ButtonLesen then shows each value as "---" and the date as the
             ' placeholder.
             Buffer_String = Buffer_String & "FFFFFFFFFFFFFFFFFFFFFFFFFFFFFFFFFFFFFFFFFFFF9DFFFFFFFF"
             Buffer_String = Buffer_String & vbLf

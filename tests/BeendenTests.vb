@@ -33,7 +33,7 @@ Public Class BeendenTests
         Dim Vorlage As New FormMain
         Vorlage.Show()
         Application.DoEvents()
-        Dim Suchen = Mitte(Vorlage.ButtonGerätSuchen), Schließen = Mitte(Vorlage.Button3)
+        Dim Suchen = Mitte(Vorlage.ButtonGerätSuchen), Schließen = Mitte(Vorlage.ButtonSchließen)
         Vorlage.Hide()
         Dim Fenster = XDoTool("search --onlyvisible --name ^NorveVex$").Length
 

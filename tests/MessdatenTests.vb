@@ -53,7 +53,7 @@ Public Class MessdatenTests
         Using Gerät As New Ersatzgerät
             Dim Fenster = Gefunden(New FormMain)
             Using Nutzer As New Bediener
-                Fenster.Button2.PerformClick()
+                Fenster.ButtonLesen.PerformClick()
                 Assert.Empty(Nutzer.Meldungen)
             End Using
             Assert.Equal({"Dach Nord;String1;15.06.2026 10:30:05;812V;8,2A;0,7MOhm;250V;20V;0,5Ohm;910W/m²;25°C;30,0°;2,50A",
@@ -84,7 +84,7 @@ Public Class MessdatenTests
                 {"0015", "03E8", "0005", "0000"}, {"0007", "FFFF", "FFFF", "FF9D"}))
             Dim Fenster = Gefunden(New FormMain)
             Using Nutzer As New Bediener
-                Fenster.Button2.PerformClick()
+                Fenster.ButtonLesen.PerformClick()
             End Using
             Dim Riso_Uiso_Rlow_T = Zeilen(Fenster.DataGridView1).Select(Function(Zeile) String.Join(" ", Zeile.Split(";"c).Where(Function(Wert, Spalte) {5, 6, 8, 10}.Contains(Spalte))))
             Assert.Equal({"<0.5MOhm 250V >10Ohm -10°C", "0,5MOhm 250V 10,0Ohm 32768°C", "12MOhm 250V 0,5Ohm -1°C",
@@ -103,8 +103,8 @@ Public Class MessdatenTests
             Fenster.DataGridView1.Item(0, 0).Value = "Dach West"
             Fenster.DataGridView1.Item(1, 2).Value = "Ost"
             Using Nutzer As New Bediener
-                Fenster.Button4.PerformClick()
-                Fenster.Button2.PerformClick()
+                Fenster.ButtonSchreiben.PerformClick()
+                Fenster.ButtonLesen.PerformClick()
                 Assert.Empty(Nutzer.Meldungen)
             End Using
             Dim Leer = ";--.--.---- --:--:--;---;---;---;---;---;---;---;---;---;---"
@@ -120,11 +120,11 @@ Public Class MessdatenTests
         Using Gerät As New Ersatzgerät
             Dim Fenster = Gefunden(New FormMain)
             Using Nutzer As New Bediener
-                Fenster.Button4.PerformClick()
+                Fenster.ButtonSchreiben.PerformClick()
                 Fenster.ButtonNeu.PerformClick()
                 Fenster.ButtonStringPlus.PerformClick()
                 Fenster.DataGridView1.Item(0, 1).Value = ""
-                Fenster.Button4.PerformClick()
+                Fenster.ButtonSchreiben.PerformClick()
                 Assert.Equal({"Es sind keine Messdaten vorhanden. Geben Sie bitte mindenstens ein Objekt und ein String in die Tabelle ein!",
                               "In der Zeile 2 fehlt die Bezeichnung des Obejktes!"}, Nutzer.Meldungen)
             End Using
@@ -153,8 +153,8 @@ Public Class MessdatenTests
         Dim Fenster As New FormMain
         Fenster.Show()
         Using Nutzer As New Bediener(Datei)
-            Fenster.Button2.PerformClick()
-            Fenster.Button4.PerformClick()
+            Fenster.ButtonLesen.PerformClick()
+            Fenster.ButtonSchreiben.PerformClick()
             Fenster.ButtonExport.PerformClick()
             Dim Kein_Gerät = "Es ist kein Gerät verbunden. Klicken Sie bitte auf die Taste 'Gerät suchen', um Verbindung zu einem Gerät herzustellen!"
             Assert.Equal({Kein_Gerät, Kein_Gerät, "Dateityp falsch, es dürfen nur die csv-Dateien ausgewählt werden!"}, Nutzer.Meldungen)
