@@ -26,9 +26,9 @@ Public Class FormMain
         Dim Adr_Reihe() As Short
         Dim Datei As String
         Dim Start_CLI As Integer, String_CLI As Integer, Obj_CLI As Integer
-        Dim Obj_weitere_Datei(162) As Boolean
+        Dim Block_vorhanden(162) As Boolean
 
-        On Error GoTo ERROR_DATUM_EINTRAG
+        On Error GoTo ERROR_HEX_KONVERTIEREN
         Dim CLI As Integer
 
         ' Datei lesen
@@ -87,7 +87,7 @@ Public Class FormMain
         Application.DoEvents()
 
         For CLI = 1 To 161
-            Obj_weitere_Datei(CLI) = False
+            Block_vorhanden(CLI) = False
         Next
         ' Only 512-byte blocks 8 to 161 are converted and written, covering indices 4096 (0x1000)
         ' to 82943. The first 4096 bytes never reach the output. A block is marked when any of its
@@ -95,14 +95,14 @@ Public Class FormMain
         For CLI = 8 To 161
             For String_CLI = 0 To 511
                 If Adr_Reihe((CLI * 512) + String_CLI) <> 255 Then
-                    Obj_weitere_Datei(CLI) = True
+                    Block_vorhanden(CLI) = True
                     Exit For
                 End If
             Next
         Next
 
         For CLI = 8 To 161
-            If Obj_weitere_Datei(CLI) = True Then
+            If Block_vorhanden(CLI) = True Then
                 For String_CLI = 0 To 31
                     Was = "nicht vorhanden"
                     For Obj_CLI = 0 To 15
@@ -160,7 +160,7 @@ Public Class FormMain
         Using FileWriter As New StreamWriter(Datei)
 
             For CLI = 8 To 161
-                If Obj_weitere_Datei(CLI) = True Then
+                If Block_vorhanden(CLI) = True Then
                     For String_CLI = 0 To 31
                         ' The presence test runs again on the transformed bytes. A row is written
                         ' only if at least one transformed byte differs from 0xFF.
@@ -222,7 +222,7 @@ Public Class FormMain
         MsgBox("fertig!", MsgBoxStyle.Information, MSGBOXTitle)
 
         Exit Sub
-ERROR_DATUM_EINTRAG:
+ERROR_HEX_KONVERTIEREN:
         MsgBox("Fehler aufgetreten: " & Err.Description, MsgBoxStyle.Critical, MSGBOXTitle)
 
     End Sub
@@ -238,7 +238,7 @@ ERROR_DATUM_EINTRAG:
     ''' and Gerät keeps the values written for the last port whose type reply matched.
     ''' </summary>
     Sub GeräteSuchen()
-        Dim Zähler As Short, Cli2 As Short
+        Dim Zähler As Short, Geräte_Anzahl As Short
         Dim COM_Array(0) As String, Geräte_Array(0) As String
 
         On Error GoTo Error_Geräte_Suchen
@@ -254,7 +254,7 @@ ERROR_DATUM_EINTRAG:
             COM_Array(Zähler) = Buffer_String
         Next
 
-        Cli2 = 0
+        Geräte_Anzahl = 0
         SerialPort1.Close()
         Gerät.verbunden = False
 
@@ -303,9 +303,9 @@ ERROR_DATUM_EINTRAG:
                         Buffer_String = Mid(Buffer_String, 1, Len(Buffer_String) - 1)
                         Gerät.Seriennummer = Buffer_String
 
-                        Cli2 = Cli2 + 1
-                        ReDim Preserve Geräte_Array(Cli2)
-                        Geräte_Array(Cli2) = Gerät.Gerätetyp & ", Seriennummer: " & Gerät.Seriennummer
+                        Geräte_Anzahl = Geräte_Anzahl + 1
+                        ReDim Preserve Geräte_Array(Geräte_Anzahl)
+                        Geräte_Array(Geräte_Anzahl) = Gerät.Gerätetyp & ", Seriennummer: " & Gerät.Seriennummer
 
                         SerialReceiveBuffer = ""
                         SerialPort1.Write("IDN:GET:FIRMWARE" & vbLf)
@@ -336,15 +336,15 @@ ERROR_DATUM_EINTRAG:
         Next
 
         ' Bedeutung der Geräteanzahl
-        If Cli2 = 0 Then
+        If Geräte_Anzahl = 0 Then
             MsgBox("Es wurde kein " & Gerätbezeichung & " an USB gefunden!", MsgBoxStyle.Exclamation, MSGBOXTitle)
             Exit Sub
-        ElseIf Cli2 = 1 Then
+        ElseIf Geräte_Anzahl = 1 Then
             MsgBox("Es wurde ein " & Gerätbezeichung & " an USB gefunden!", MsgBoxStyle.Information, MSGBOXTitle)
             LabelVerbundenesGerät.Text = Geräte_Array(1)
             GerätIstVerbunden()
             Exit Sub
-        ElseIf Cli2 > 1 Then
+        ElseIf Geräte_Anzahl > 1 Then
             Exit Sub
         End If
 
@@ -497,7 +497,7 @@ Error_Geräte_Suchen:
         Dim Adr As Integer
         Dim Adr_Reihe() As Short
         Dim Datei As String
-        Dim Adr_reihen_übertragen_3(648) As Boolean
+        Dim Adr_reihen_übertragen(648) As Boolean
 
         On Error GoTo Error_FW_Update
         Dim Buffer_String As String, Buffer_String_2 As String
@@ -586,7 +586,7 @@ Error_Geräte_Suchen:
         ' Memory is handled as 648 pages of 128 bytes, covering indices 0 to 82943. A page is
         ' marked only if it holds a byte other than 0xFF.
         For Str_CLI = 0 To 647
-            Adr_reihen_übertragen_3(Str_CLI) = False
+            Adr_reihen_übertragen(Str_CLI) = False
             Dim weiter As Boolean
             weiter = False
             For CLI = 0 To 127
@@ -596,18 +596,18 @@ Error_Geräte_Suchen:
                 End If
             Next
             If weiter = True Then
-                Adr_reihen_übertragen_3(Str_CLI) = True
+                Adr_reihen_übertragen(Str_CLI) = True
             End If
         Next
 
         ' Marks are widened to groups of four pages. A whole 512-byte block is sent when any of
         ' its pages holds data.
         For Str_CLI = 0 To 647 Step 4
-            If Adr_reihen_übertragen_3(Str_CLI) = True Or Adr_reihen_übertragen_3(Str_CLI + 1) = True Or Adr_reihen_übertragen_3(Str_CLI + 2) = True Or Adr_reihen_übertragen_3(Str_CLI + 3) = True Then
-                Adr_reihen_übertragen_3(Str_CLI) = True
-                Adr_reihen_übertragen_3(Str_CLI + 1) = True
-                Adr_reihen_übertragen_3(Str_CLI + 2) = True
-                Adr_reihen_übertragen_3(Str_CLI + 3) = True
+            If Adr_reihen_übertragen(Str_CLI) = True Or Adr_reihen_übertragen(Str_CLI + 1) = True Or Adr_reihen_übertragen(Str_CLI + 2) = True Or Adr_reihen_übertragen(Str_CLI + 3) = True Then
+                Adr_reihen_übertragen(Str_CLI) = True
+                Adr_reihen_übertragen(Str_CLI + 1) = True
+                Adr_reihen_übertragen(Str_CLI + 2) = True
+                Adr_reihen_übertragen(Str_CLI + 3) = True
             End If
         Next
 
@@ -617,7 +617,7 @@ Error_Geräte_Suchen:
         Dim String_Anzahl As Integer
         String_Anzahl = 0
         For Str_CLI = 0 To 647
-            If Adr_reihen_übertragen_3(Str_CLI) = True Then
+            If Adr_reihen_übertragen(Str_CLI) = True Then
                 String_Anzahl = String_Anzahl + 1
             End If
         Next
@@ -638,10 +638,10 @@ Error_Geräte_Suchen:
         End If
 
         ' übertragen
-        Adr_reihen_übertragen_3(508) = False
-        Adr_reihen_übertragen_3(509) = False
-        Adr_reihen_übertragen_3(510) = False
-        Adr_reihen_übertragen_3(511) = False
+        Adr_reihen_übertragen(508) = False
+        Adr_reihen_übertragen(509) = False
+        Adr_reihen_übertragen(510) = False
+        Adr_reihen_übertragen(511) = False
         Dim String_zähler As Integer
         Dim Fehler_gesamt As Integer
         Dim Fehler_pro_abschnitt As Integer
@@ -649,7 +649,7 @@ Error_Geräte_Suchen:
         String_zähler = 0
         Fehler_gesamt = 0
         For Str_CLI = 0 To 647
-            If Adr_reihen_übertragen_3(Str_CLI) = True Then
+            If Adr_reihen_übertragen(Str_CLI) = True Then
                 String_zähler = String_zähler + 1
                 Fehler_pro_abschnitt = 0
 firmware_schreiben_fehler_1:
@@ -999,12 +999,12 @@ Error_BB_Lesen:
     ''' </summary>
     Private Sub ButtonLesen_Click(sender As System.Object, e As System.EventArgs) Handles ButtonLesen.Click
         Dim Zähler_Start As Integer, Zähler_Ende As Integer, Anzahl_Strings As Integer
-        Dim Buffer_String As String, Buffer_String_2 As String, Buffer_String_3 As Double, Buffer_String_4 As String, Buffer_String_5 As String
+        Dim Buffer_String As String, Buffer_String_2 As String, Buffer_Zahl As Double, Buffer_String_4 As String, Buffer_String_5 As String
         Dim Prozent_Gesamt_Neu As Integer
-        Dim CLI_1 As Integer, CLI_2 As Integer, CLI_3 As Integer, CLI_4 As Integer, CLI_5 As Integer, CLI_6 As Short
+        Dim CLI_1 As Integer, CLI_2 As Integer, CLI_3 As Integer, CLI_4 As Integer, CLI_5 As Integer, Fehler_in_Folge As Short
         Dim Obj_Adr As Integer, Str_Adr As Integer
         On Error GoTo Error_MW_Lesen
-        CLI_6 = 0
+        Fehler_in_Folge = 0
         DataGridView1.Rows.Clear()
 
         If InStr(Gerät.FW_Version, "Loader") Then
@@ -1061,7 +1061,7 @@ try_again:
             Buffer_String = SerialReceiveBuffer
             If InStr(Buffer_String, "MW:WAS:READ") <> 0 Then
                 ' reset long_time_error
-                CLI_6 = 0
+                Fehler_in_Folge = 0
 
                 ' lesen
                 Obj_Adr = CInt(Int("&H" & Mid(Buffer_String, 20, 4)))
@@ -1080,10 +1080,10 @@ try_again:
                 Next
 
             Else
-                ' CLI_6 counts consecutive failed reads and is reset by every good reply. A sixth
-                ' failure in a row aborts.
-                CLI_6 = CLI_6 + 1
-                If CLI_6 > 5 Then GoTo Error_MW_Lesen
+                ' Fehler_in_Folge counts consecutive failed reads and is reset by every good reply. A
+                ' sixth failure in a row aborts.
+                Fehler_in_Folge = Fehler_in_Folge + 1
+                If Fehler_in_Folge > 5 Then GoTo Error_MW_Lesen
                 GoTo try_again
             End If
 
@@ -1108,7 +1108,7 @@ try_again_2:
                 Buffer_String = SerialReceiveBuffer
                 If InStr(Buffer_String, "MW:WAS:READ") <> 0 Then
                     ' reset long_time_error
-                    CLI_6 = 0
+                    Fehler_in_Folge = 0
                     CLI_2 = CLI_2 + 1
 
                     Prozent_Gesamt_Neu = CInt(Int(((CLI_1 + CLI_2) * 100) / Zähler_Ende))
@@ -1181,29 +1181,29 @@ try_again_2:
                         ' 123 gives 12.3, shown as 12MOhm. Other voltages use whole MOhm, with
                         ' limits below 1 and above 20.
                         If MW(CLI_2).Uiso = "250V" Then
-                            Buffer_String_3 = CDbl(Int("&H" & Buffer_String_2) / 10)
-                            If Buffer_String_3 < 0.5 Then
+                            Buffer_Zahl = CDbl(Int("&H" & Buffer_String_2) / 10)
+                            If Buffer_Zahl < 0.5 Then
                                 MW(CLI_2).Riso = "<0.5MOhm"
                             Else
-                                If Buffer_String_3 > 20 Then
+                                If Buffer_Zahl > 20 Then
                                     MW(CLI_2).Riso = ">20MOhm"
                                 Else
-                                    If Buffer_String_3 < 1 Then
-                                        MW(CLI_2).Riso = Format(Buffer_String_3, "0.0") & "MOhm"
+                                    If Buffer_Zahl < 1 Then
+                                        MW(CLI_2).Riso = Format(Buffer_Zahl, "0.0") & "MOhm"
                                     Else
-                                        MW(CLI_2).Riso = Format(Buffer_String_3, "0") & "MOhm"
+                                        MW(CLI_2).Riso = Format(Buffer_Zahl, "0") & "MOhm"
                                     End If
                                 End If
                             End If
                         Else
-                            Buffer_String_3 = CDbl(Int("&H" & Buffer_String_2))
-                            If Buffer_String_3 < 1 Then
+                            Buffer_Zahl = CDbl(Int("&H" & Buffer_String_2))
+                            If Buffer_Zahl < 1 Then
                                 MW(CLI_2).Riso = "<1MOhm"
                             Else
-                                If Buffer_String_3 > 20 Then
+                                If Buffer_Zahl > 20 Then
                                     MW(CLI_2).Riso = ">20MOhm"
                                 Else
-                                    MW(CLI_2).Riso = Buffer_String_3.ToString & "MOhm"
+                                    MW(CLI_2).Riso = Buffer_Zahl.ToString & "MOhm"
                                 End If
                             End If
 
@@ -1225,11 +1225,11 @@ try_again_2:
                     Else
                         ' Rlow arrives in tenths of an ohm. Anything above 10 ohm is shown as
                         ' ">10Ohm".
-                        Buffer_String_3 = CDbl(Int("&H" & Buffer_String_2) / 10)
-                        If Buffer_String_3 > 10 Then
+                        Buffer_Zahl = CDbl(Int("&H" & Buffer_String_2) / 10)
+                        If Buffer_Zahl > 10 Then
                             MW(CLI_2).Rlow = ">10Ohm"
                         Else
-                            MW(CLI_2).Rlow = Format(Buffer_String_3, "0.0") & "Ohm"
+                            MW(CLI_2).Rlow = Format(Buffer_Zahl, "0.0") & "Ohm"
                         End If
                     End If
 
@@ -1246,11 +1246,11 @@ try_again_2:
                     If Buffer_String_2 = "FF9D" Then
                         MW(CLI_2).T = "---"
                     Else
-                        Buffer_String_3 = CDbl(Int("&H" & Buffer_String_2))
+                        Buffer_Zahl = CDbl(Int("&H" & Buffer_String_2))
                         ' Values above 32768 are taken as negative: 0xFFF6 = 65526 gives -10°C.
                         ' Exactly 32768 stays positive.
-                        If Buffer_String_3 > 32768 Then Buffer_String_3 = Buffer_String_3 - 65536
-                        MW(CLI_2).T = Buffer_String_3.ToString & "°C"
+                        If Buffer_Zahl > 32768 Then Buffer_Zahl = Buffer_Zahl - 65536
+                        MW(CLI_2).T = Buffer_Zahl.ToString & "°C"
                     End If
 
                     Buffer_String_2 = Mid(Buffer_String, 102, 4)
@@ -1270,8 +1270,8 @@ try_again_2:
                     End If
 
                 Else
-                    CLI_6 = CLI_6 + 1
-                    If CLI_6 > 5 Then GoTo Error_MW_Lesen
+                    Fehler_in_Folge = Fehler_in_Folge + 1
+                    If Fehler_in_Folge > 5 Then GoTo Error_MW_Lesen
                     GoTo try_again_2
                 End If
             Next
@@ -1336,7 +1336,7 @@ Error_MW_Lesen:
         Dim String_Liste() As sMS_Strsatz
         Dim CLI As Integer, Buffer_String As String, Buffer_String_2 As String
         Dim Fehler_Cli As Short
-        On Error GoTo ERROR_DIALOG_KONSTRUKTOR
+        On Error GoTo ERROR_MW_SCHREIBEN
         Dim Objekt_Zähler As Integer
         Dim String_Zähler As Integer
         Dim Objekt_Name_bearbeitet As String
@@ -1480,7 +1480,7 @@ Schleife_3:
             If Fehler_Cli <= 5 Then
                 GoTo Schleife_3
             Else
-                GoTo ERROR_DIALOG_KONSTRUKTOR
+                GoTo ERROR_MW_SCHREIBEN
             End If
         End If
 
@@ -1561,7 +1561,7 @@ Schleife_2:
                 If Fehler_Cli <= 5 Then
                     GoTo Schleife_2
                 Else
-                    GoTo ERROR_DIALOG_KONSTRUKTOR
+                    GoTo ERROR_MW_SCHREIBEN
                 End If
 
             End If
@@ -1632,7 +1632,7 @@ Schleife:
                 If Fehler_Cli <= 5 Then
                     GoTo Schleife
                 Else
-                    GoTo ERROR_DIALOG_KONSTRUKTOR
+                    GoTo ERROR_MW_SCHREIBEN
                 End If
 
             End If
@@ -1670,7 +1670,7 @@ Schleife_6:
                 If Fehler_Cli <= 5 Then
                     GoTo Schleife_6
                 Else
-                    GoTo ERROR_DIALOG_KONSTRUKTOR
+                    GoTo ERROR_MW_SCHREIBEN
                 End If
             End If
 
@@ -1704,7 +1704,7 @@ Schleife_6:
                 If Fehler_Cli <= 5 Then
 
                 Else
-                    GoTo ERROR_DIALOG_KONSTRUKTOR
+                    GoTo ERROR_MW_SCHREIBEN
                 End If
             End If
         Loop
@@ -1732,21 +1732,21 @@ Schleife_6:
                 If Fehler_Cli <= 5 Then
 
                 Else
-                    GoTo ERROR_DIALOG_KONSTRUKTOR
+                    GoTo ERROR_MW_SCHREIBEN
                 End If
             End If
         Loop
 
         On Error Resume Next
         Close_COM_Savety()
-        On Error GoTo ERROR_DIALOG_KONSTRUKTOR
+        On Error GoTo ERROR_MW_SCHREIBEN
 
         Label1.Text = "Messdaten wurden ins Gerät geschrieben"
         Delay(1000)
         Panel1.Visible = False
 
         Exit Sub
-ERROR_DIALOG_KONSTRUKTOR:
+ERROR_MW_SCHREIBEN:
         ProgressBar1.Visible = False
         Panel1.Visible = False
         If Err.Number = 57 Then
@@ -1831,17 +1831,17 @@ ERROR_MW_EXPORT:
     ''' nothing is added.
     ''' </summary>
     Private Sub ButtonStringPlus_Click(sender As System.Object, e As System.EventArgs) Handles ButtonStringPlus.Click
-        Dim CLI As Short, String_Name As String
+        Dim CLI As Short, Objekt_Name As String
         If DataGridView1.Rows.Count() = 1 Then Exit Sub
-        String_Name = DataGridView1.Item(0, DataGridView1.Rows.Count() - 2).Value
+        Objekt_Name = DataGridView1.Item(0, DataGridView1.Rows.Count() - 2).Value
         CLI = 1
         For CLI_2 As Integer = 1 To (DataGridView1.Rows.Count() - 1)
-            If DataGridView1.Item(0, CLI_2 - 1).Value = String_Name Then
+            If DataGridView1.Item(0, CLI_2 - 1).Value = Objekt_Name Then
                 CLI = CLI + 1
             End If
         Next
         DataGridView1.Rows.Add()
-        DataGridView1.Item(0, DataGridView1.Rows.Count() - 2).Value = String_Name
+        DataGridView1.Item(0, DataGridView1.Rows.Count() - 2).Value = Objekt_Name
         DataGridView1.Item(1, DataGridView1.Rows.Count() - 2).Value = "String" & CLI.ToString
         DataGridView1.FirstDisplayedScrollingRowIndex = DataGridView1.Rows.Count() - 1
     End Sub
