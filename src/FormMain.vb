@@ -362,7 +362,7 @@ Error_Geräte_Suchen:
     ''' least 1.
     ''' </summary>
     Sub Delay(Zeit As Short)
-        TimerDelay.Interval = CInt(Zeit)
+        TimerDelay.Interval = Zeit
         TimerDelay.Enabled = True
 
         Do Until TimerDelay.Enabled = False
@@ -397,9 +397,7 @@ Error_Geräte_Suchen:
     ''' before each command so only the new reply is seen.
     ''' </summary>
     Private Sub SerialPort1_DataReceived(sender As System.Object, e As System.IO.Ports.SerialDataReceivedEventArgs) Handles SerialPort1.DataReceived
-        Dim ReadBuffer As String
-        ReadBuffer = SerialPort1.ReadExisting
-        SerialReceiveBuffer = SerialReceiveBuffer + ReadBuffer
+        SerialReceiveBuffer = SerialReceiveBuffer + SerialPort1.ReadExisting
     End Sub
 
     ''' <summary>
@@ -657,18 +655,18 @@ firmware_schreiben_fehler_1:
                 ' The command is "FW:WB", the byte address as three two-digit hex bytes, 128 data
                 ' bytes as 256 hex digits, and a line feed: 268 characters in all. Page 130 starts
                 ' at 16640 = 0x004100, giving "FW:WB004100".
-                Buffer_String_2 = Hex((CInt(Str_CLI) * 128 And &HFF0000) \ &H10000)
+                Buffer_String_2 = Hex((Str_CLI * 128 And &HFF0000) \ &H10000)
                 If Len(Buffer_String_2) < 2 Then Buffer_String_2 = "0" & Buffer_String_2
                 Buffer_String = Buffer_String & Buffer_String_2
-                Buffer_String_2 = Hex((CInt(Str_CLI) * 128 And &HFF00) \ &H100)
+                Buffer_String_2 = Hex((Str_CLI * 128 And &HFF00) \ &H100)
                 If Len(Buffer_String_2) < 2 Then Buffer_String_2 = "0" & Buffer_String_2
                 Buffer_String = Buffer_String & Buffer_String_2
-                Buffer_String_2 = Hex(CInt(Str_CLI) * 128 And &HFF)
+                Buffer_String_2 = Hex(Str_CLI * 128 And &HFF)
                 If Len(Buffer_String_2) < 2 Then Buffer_String_2 = "0" & Buffer_String_2
                 Buffer_String = Buffer_String & Buffer_String_2
 
                 For CLI = 0 To 127
-                    Buffer_String_2 = Hex(Adr_Reihe((CInt(Str_CLI) * 128) + CLI))
+                    Buffer_String_2 = Hex(Adr_Reihe((Str_CLI * 128) + CLI))
                     If Len(Buffer_String_2) < 2 Then Buffer_String_2 = "0" & Buffer_String_2
                     Buffer_String = Buffer_String & Buffer_String_2
                 Next
@@ -735,18 +733,18 @@ firmware_schreiben_fehler_1:
             Fehler_pro_abschnitt = 0
 firmware_schreiben_fehler_2:
             Buffer_String = "FW:WB"
-            Buffer_String_2 = Hex((CInt(Str_CLI) * 128 And &HFF0000) \ &H10000)
+            Buffer_String_2 = Hex((Str_CLI * 128 And &HFF0000) \ &H10000)
             If Len(Buffer_String_2) < 2 Then Buffer_String_2 = "0" & Buffer_String_2
             Buffer_String = Buffer_String & Buffer_String_2
-            Buffer_String_2 = Hex((CInt(Str_CLI) * 128 And &HFF00) \ &H100)
+            Buffer_String_2 = Hex((Str_CLI * 128 And &HFF00) \ &H100)
             If Len(Buffer_String_2) < 2 Then Buffer_String_2 = "0" & Buffer_String_2
             Buffer_String = Buffer_String & Buffer_String_2
-            Buffer_String_2 = Hex(CInt(Str_CLI) * 128 And &HFF)
+            Buffer_String_2 = Hex(Str_CLI * 128 And &HFF)
             If Len(Buffer_String_2) < 2 Then Buffer_String_2 = "0" & Buffer_String_2
             Buffer_String = Buffer_String & Buffer_String_2
 
             For CLI = 0 To 127
-                Buffer_String_2 = Hex(Adr_Reihe((CInt(Str_CLI) * 128) + CLI))
+                Buffer_String_2 = Hex(Adr_Reihe((Str_CLI * 128) + CLI))
                 If Len(Buffer_String_2) < 2 Then Buffer_String_2 = "0" & Buffer_String_2
                 Buffer_String = Buffer_String & Buffer_String_2
             Next
@@ -1075,7 +1073,7 @@ try_again:
                 For CLI_4 = 0 To 8
                     Buffer_String_2 = Mid(Buffer_String, 36 + (CLI_4 * 2), 2)
                     If Buffer_String_2 <> "00" Then
-                        Buffer_String_4 = Buffer_String_4 & CStr(Chr(CInt("&H" & Buffer_String_2)))
+                        Buffer_String_4 = Buffer_String_4 & Chr(CInt("&H" & Buffer_String_2))
                     End If
                 Next
 
@@ -1125,7 +1123,7 @@ try_again_2:
                     For CLI_4 = 0 To 8
                         Buffer_String_2 = Mid(Buffer_String, 24 + (CLI_4 * 2), 2)
                         If Buffer_String_2 <> "00" Then
-                            Buffer_String_5 = Buffer_String_5 & CStr(Chr(CInt("&H" & Buffer_String_2)))
+                            Buffer_String_5 = Buffer_String_5 & Chr(CInt("&H" & Buffer_String_2))
                         End If
 
                     Next
@@ -1533,9 +1531,7 @@ Schleife_2:
                 Buffer_String = Buffer_String & Buffer_String_2
             Next
             For CLI = Len(Objekt_Liste(Objekt_Zähler).Obj_Name) + 1 To 16
-                Buffer_String_2 = " "
-                Buffer_String_2 = Hex(Asc(Buffer_String_2))
-                Buffer_String = Buffer_String & Buffer_String_2
+                Buffer_String = Buffer_String & Hex(Asc(" "))
             Next
 
             Buffer_String = Buffer_String & vbLf
@@ -1598,9 +1594,7 @@ Schleife:
                 Buffer_String = Buffer_String & Buffer_String_2
             Next
             For CLI = Len(String_Liste(String_Zähler).Str_Name) + 1 To 16
-                Buffer_String_2 = " "
-                Buffer_String_2 = Hex(Asc(Buffer_String_2))
-                Buffer_String = Buffer_String & Buffer_String_2
+                Buffer_String = Buffer_String & Hex(Asc(" "))
             Next
 
             ' After the name, every measurement field is sent as F digits, with FF9D in the
