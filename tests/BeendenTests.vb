@@ -1,5 +1,5 @@
 ''' <summary>
-''' Job 14, "Schließen": End ends the process that runs it, so the program runs as a process of
+''' "Schließen": End ends the process that runs it, so the program runs as a process of
 ''' its own under the test's display, and xdotool clicks and types as a user does.
 ''' </summary>
 Public Class BeendenTests

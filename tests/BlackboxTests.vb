@@ -1,6 +1,6 @@
 ''' <summary>
-''' Job 3, the service prompt, and jobs 10 and 11, "Blackbox auslesen" and "Blackbox nullen", with
-''' the rules by which ButtonBBLesen_Click parses the reply.
+''' The service prompt, "Blackbox auslesen" and "Blackbox nullen", with the rules
+''' by which ButtonBBLesen_Click parses the reply.
 ''' </summary>
 Public Class BlackboxTests
 

@@ -1,5 +1,5 @@
 ''' <summary>
-''' Jobs 12 and 13: "Firmware-Update" with the stand-in's loader and the "Hex => Dat Konverter",
+''' "Firmware-Update" with the stand-in's loader and the "Hex => Dat Konverter",
 ''' with the rules they rest on. The tests make their own .hex and .dat files.
 ''' </summary>
 Public Class FirmwareTests

@@ -1,5 +1,5 @@
 ''' <summary>
-''' Jobs 1 and 2: the start and the device search, through FormMain as the program shows it.
+''' The start and the device search, through FormMain as the program shows it.
 ''' </summary>
 Public Class GeraetTests
 

@@ -1,5 +1,5 @@
 ''' <summary>
-''' Jobs 4 to 9, the group "Messdaten": neu, + Objekt, + String, lesen, schreiben, exportieren, the
+''' The group "Messdaten": neu, + Objekt, + String, lesen, schreiben, exportieren, the
 ''' rules that lesen formats by and the checks that the handlers make.
 ''' </summary>
 Public Class MessdatenTests
